@@ -1,0 +1,55 @@
+Imports System.IO
+Imports Microsoft.Win32
+
+' The rules that the jobs rest on, where a fault would hide.
+Public Class RuleTests
+
+    <Fact>
+    Sub APathEndingInABackslashIsSearchedAsAFolderAndAnEmptyFolderWritesNoOutput()
+        Using s As New Session()
+            Directory.CreateDirectory(Path.Combine(s.Folder, "empty"))
+            s.Fill(Path.Combine(s.Folder, "empty") & "\", "error", "found.txt")
+            s.Click(s.Form.btnGo)
+            Assert.True(s.Finished())
+            Assert.True(s.Form.chkIsDir.Checked)
+            Assert.False(File.Exists("found.txt"))
+            Assert.False(Directory.Exists("PML_Found_Files"))
+        End Using
+    End Sub
+
+    <Fact>
+    Sub AFileWithoutAMatchGivesAnEmptyOutputFile()
+        Using s As New Session()
+            s.Fill(s.Write("app.log", "start", "fine"), "error", "out.txt")
+            Assert.True(s.Go())
+            Assert.True(s.Finished())
+            Assert.Equal("", File.ReadAllText("out.txt"))
+        End Using
+    End Sub
+
+    <Fact>
+    Sub APausedSearchStillBlocksGoAndQuitEndsIt()
+        Using s As New Session()
+            s.Fill(s.LongLog(), "error", "out.txt")
+            Assert.True(s.Go())
+            Dim search = s.Search()
+            s.Click(s.Form.btnPause)
+            s.Click(s.Form.btnGo)
+            Assert.True(s.WaitFor(Function() s.Messages.Contains("Please Quit the current search before starting a new one.")))
+            s.Click(s.Form.btnQuit)
+            Assert.True(s.WaitFor(Function() Not search.IsAlive))
+            Assert.Equal("Pause", s.Form.btnPause.Text)
+            Assert.False(File.Exists("out.txt"))
+        End Using
+    End Sub
+
+    <Fact>
+    Sub TheFirstStartLeavesTheBoxesEmpty()
+        Registry.CurrentUser.DeleteSubKeyTree("SOFTWARE\\ParseMyLog", False)
+        Using s As New Session()
+            Assert.Equal("", s.Form.txtInputFile.Text & s.Form.txtSearchText.Text & s.Form.txtOutputFile.Text)
+            Assert.False(s.Form.chkIsDir.Checked)
+            Assert.NotNull(Registry.CurrentUser.OpenSubKey("SOFTWARE\\ParseMyLog"))
+        End Using
+    End Sub
+End Class
