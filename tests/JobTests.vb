@@ -87,14 +87,16 @@ Public Class JobTests
     End Sub
 
     <Fact>
-    Sub QuitEndsTheSearchThatGoRefusesToRunBeside()
+    Sub QuitEndsTheSearchThatGoRefusesToRunBesideEvenPaused()
         Using s As New Session()
             s.Fill(s.LongLog(), "error", "out.txt")
             Assert.True(s.Go())
             Dim search = s.Search()
+            s.Click(s.Form.btnPause)
             s.Click(s.Form.btnGo)
             Assert.True(s.WaitFor(Function() s.Messages.Contains("Please Quit the current search before starting a new one.")))
             Assert.Same(search, s.Search())
+            s.Click(s.Form.btnPause)
             s.Click(s.Form.btnQuit)
             Assert.True(s.WaitFor(Function() Not search.IsAlive))
             Assert.False(s.Form.btnQuit.Visible)

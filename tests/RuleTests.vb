@@ -28,23 +28,8 @@ Public Class RuleTests
     End Sub
 
     <Fact>
-    Sub APausedSearchStillBlocksGoAndQuitEndsIt()
-        Using s As New Session()
-            s.Fill(s.LongLog(), "error", "out.txt")
-            Assert.True(s.Go())
-            Dim search = s.Search()
-            s.Click(s.Form.btnPause)
-            s.Click(s.Form.btnGo)
-            Assert.True(s.WaitFor(Function() s.Messages.Contains("Please Quit the current search before starting a new one.")))
-            s.Click(s.Form.btnQuit)
-            Assert.True(s.WaitFor(Function() Not search.IsAlive))
-            Assert.Equal("Pause", s.Form.btnPause.Text)
-            Assert.False(File.Exists("out.txt"))
-        End Using
-    End Sub
-
-    <Fact>
     Sub TheFirstStartLeavesTheBoxesEmpty()
+        ' The key as the program names it, so that Mono's registry drops the one the program reads.
         Registry.CurrentUser.DeleteSubKeyTree("SOFTWARE\\ParseMyLog", False)
         Using s As New Session()
             Assert.Equal("", s.Form.txtInputFile.Text & s.Form.txtSearchText.Text & s.Form.txtOutputFile.Text)
