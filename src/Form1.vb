@@ -36,6 +36,7 @@ Public Class Form1
     End Sub
     <System.Diagnostics.DebuggerStepThrough()> Private Sub btnGo_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnGo.Click
 
+        RemoveHandler AppDomain.CurrentDomain.UnhandledException, AddressOf Me.UnhandledException
         AddHandler AppDomain.CurrentDomain.UnhandledException, AddressOf Me.UnhandledException
 
         ' Only one search runs at a time. A paused search is still alive and blocks a new one.
@@ -147,8 +148,8 @@ Public Class Form1
         reg.SetValue("Output", txtOutputFile.Text)
 #End Region
 
-        ProgressBar1.Visible = True
-        ProgressBar1.Value = 0
+        Me.Invoke(New MethodInvoker(Sub() ProgressBar1.Visible = True))
+        Me.Invoke(New MethodInvoker(Sub() ProgressBar1.Value = 0))
         Dim strInputStr As String = Nothing
         Dim SinglLine As String = Nothing
         Dim OutStr As String = Nothing
@@ -158,6 +159,7 @@ Public Class Form1
         If chkIsDir.Checked <> True Then ' File
 
             reg.SetValue("IsDir", 0)
+            reg.Close()
 
             Dim fsI As New FileStream(txtInputFile.Text, FileMode.Open, FileAccess.Read)
             Dim sI As New StreamReader(fsI)
@@ -168,7 +170,7 @@ Public Class Form1
             sI.Close()
 
             ' split into seperate lines
-            Dim SinglFile As String() = Readstr.Split(CChar(vbCr))
+            Dim SinglFile As String() = Readstr.Split(New String() {vbCrLf, vbCr, vbLf}, StringSplitOptions.None)
 
             ' search each line for search string
             ' If exists copy to new  variable
@@ -178,9 +180,9 @@ Public Class Form1
             For i = 0 To Input - 1
 
                 ' The percentage shown is the total before this line's share is added.
-                StatusBar1.Text = "Reading Line " & i + 1 & " of " & Input & vbTab & CInt(aprog) & " % complete"
+                Me.Invoke(New MethodInvoker(Sub() StatusBar1.Text = "Reading Line " & i + 1 & " of " & Input & vbTab & CInt(aprog) & " % complete"))
                 aprog = aprog + inpPerc
-                ProgressBar1.Value = CInt(aprog)
+                Me.Invoke(New MethodInvoker(Sub() ProgressBar1.Value = CInt(aprog)))
                 ' The 7 ms pause applies to every line, so 1000 lines add about 7 seconds.
                 Thread.Sleep(7)
 
@@ -205,14 +207,15 @@ Public Class Form1
 
             Thread.Sleep(1000)
 
-            ProgressBar1.Visible = False
+            Me.Invoke(New MethodInvoker(Sub() ProgressBar1.Visible = False))
 
         Else ' Directory
 
             reg.SetValue("IsDir", 1)
+            reg.Close()
 
             ' Make sure the end of the input string ENDS with a "\"
-            If txtInputFile.Text.EndsWith("\") = False Then txtInputFile.Text &= "\"
+            If txtInputFile.Text.EndsWith("\") = False Then Me.Invoke(New MethodInvoker(Sub() txtInputFile.Text &= "\"))
 
             ' Get the files located in the users directory in to a string array
             Dim strfiles As String() = Directory.GetFiles(txtInputFile.Text)
@@ -223,9 +226,9 @@ Public Class Form1
             inpPerc = 100 / Input
             For Each strn In strfiles
                 i = i + 1
-                StatusBar1.Text = "Reading File " & CStr(i) & " of " & Input & vbTab & CInt(aprog) & " % complete"
+                Me.Invoke(New MethodInvoker(Sub() StatusBar1.Text = "Reading File " & CStr(i) & " of " & Input & vbTab & CInt(aprog) & " % complete"))
                 aprog = aprog + inpPerc
-                ProgressBar1.Value = CInt(aprog)
+                Me.Invoke(New MethodInvoker(Sub() ProgressBar1.Value = CInt(aprog)))
 
                 Dim fs1 As New FileStream(strn, FileMode.Open, FileAccess.Read)
                 Dim tr1 As New StreamReader(fs1)
@@ -261,15 +264,15 @@ Public Class Form1
             Next
 
             ' This forces the bar to full, whatever the rounding of the accumulated shares.
-            ProgressBar1.Value = 100
+            Me.Invoke(New MethodInvoker(Sub() ProgressBar1.Value = 100))
             Thread.Sleep(2000)
 
         End If
-        ProgressBar1.Visible = False
-        btnPause.Visible = False
-        btnQuit.Visible = False
+        Me.Invoke(New MethodInvoker(Sub() ProgressBar1.Visible = False))
+        Me.Invoke(New MethodInvoker(Sub() btnPause.Visible = False))
+        Me.Invoke(New MethodInvoker(Sub() btnQuit.Visible = False))
 
-        StatusBar1.Text = ""
+        Me.Invoke(New MethodInvoker(Sub() StatusBar1.Text = ""))
         MsgBox("Finished Searching Files.", MsgBoxStyle.Information)
         ' Clearing t lets the next Go click start a new search.
         t = Nothing
@@ -279,7 +282,7 @@ Public Class Form1
         If Not t Is Nothing Then
             ' A suspended thread is resumed before Abort, because aborting a suspended thread
             ' throws ThreadStateException.
-            If t.ThreadState = ThreadState.Suspended Then
+            If (t.ThreadState And (ThreadState.Suspended Or ThreadState.SuspendRequested)) <> 0 Then
                 t.Resume()
                 Thread.Sleep(500)
             End If
@@ -296,7 +299,7 @@ Public Class Form1
 
         ' CreateSubKey opens the key if it already exists, so on first run every value below is
         ' missing and the boxes stay empty.
-        Registry.CurrentUser.CreateSubKey("SOFTWARE\\ParseMyLog")
+        Registry.CurrentUser.CreateSubKey("SOFTWARE\\ParseMyLog").Close()
 
         ' Get Registry Key
         reg = Registry.CurrentUser.OpenSubKey("SOFTWARE\\ParseMyLog", True)
@@ -307,7 +310,17 @@ Public Class Form1
 
         ' DoStuff stores IsDir as 0 or 1. A missing value leaves the box unchecked.
         If reg.GetValue("IsDir") = 1 Then chkIsDir.Checked = True
+        reg.Close()
 
+    End Sub
+
+    Private Sub Form1_Closing(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles MyBase.Closing
+        ' Closing the window ends a running or paused search, as Exit does, so that it neither
+        ' keeps the program alive nor reaches the window once it is gone.
+        If Not t Is Nothing AndAlso t.IsAlive Then
+            If (t.ThreadState And (ThreadState.Suspended Or ThreadState.SuspendRequested)) <> 0 Then t.Resume()
+            t.Abort()
+        End If
     End Sub
 
     Private Sub btnPause_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnPause.Click
@@ -326,14 +339,15 @@ Public Class Form1
 
     Private Sub btnQuit_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnQuit.Click
         ' Same rule as Exit: resume a paused search before aborting it.
-        If t.ThreadState = ThreadState.Suspended Then
+        If (t.ThreadState And (ThreadState.Suspended Or ThreadState.SuspendRequested)) <> 0 Then
             t.Resume()
             Thread.Sleep(750)
         End If
         t.Abort()
         Thread.Sleep(500)
         ProgressBar1.Visible = False
-        StatusBar1.Text = ""
+        ' Queued, so that it follows a status update that the search left waiting for this thread.
+        Me.BeginInvoke(New MethodInvoker(Sub() StatusBar1.Text = ""))
         btnPause.Text = "Pause"
         btnPause.Visible = False
         btnQuit.Visible = False

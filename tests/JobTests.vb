@@ -19,12 +19,23 @@ Public Class JobTests
     Sub SearchFileWritesNumberedMatchingLinesLowerCased()
         Using s As New Session()
             s.Fill(s.Write("app.log", "start", "ERROR one", "fine", "an Error two"), "error", "out.txt")
+            ' As under a debugger, a control may change only on the window's thread.
+            Control.CheckForIllegalCrossThreadCalls = True
             Assert.True(s.Go("Reading Line "))
             Assert.Matches("^Reading Line [1-5] of 5" & vbTab & "\d+ % complete$", s.Form.StatusBar1.Text)
             Assert.True(s.WaitFor(Function() s.Form.ProgressBar1.Value >= 80))
+            ' Mono's message box, shown by the search's thread, would disable the window itself.
+            Control.CheckForIllegalCrossThreadCalls = False
             Assert.True(s.Finished())
             Assert.Equal("2" & vbTab & "error one" & vbCrLf & "4" & vbTab & "an error two" & vbCrLf, File.ReadAllText("out.txt"))
             Assert.Equal("", s.Form.StatusBar1.Text)
+            ' Lines that end in LF alone.
+            File.WriteAllText("unix.log", "start" & vbLf & "an Error" & vbLf)
+            s.Fill("unix.log", "error", "out.txt")
+            s.Messages.Clear()
+            Assert.True(s.Go())
+            Assert.True(s.Finished())
+            Assert.Equal("2" & vbTab & "an error" & vbCrLf, File.ReadAllText("out.txt"))
         End Using
     End Sub
 
@@ -90,16 +101,21 @@ Public Class JobTests
     Sub QuitEndsTheSearchThatGoRefusesToRunBesideEvenPaused()
         Using s As New Session()
             s.Fill(s.LongLog(), "error", "out.txt")
-            Assert.True(s.Go())
-            Dim search = s.Search()
-            s.Click(s.Form.btnPause)
-            s.Click(s.Form.btnGo)
-            Assert.True(s.WaitFor(Function() s.Messages.Contains("Please Quit the current search before starting a new one.")))
-            Assert.Same(search, s.Search())
-            s.Click(s.Form.btnPause)
-            s.Click(s.Form.btnQuit)
-            Assert.True(s.WaitFor(Function() Not search.IsAlive))
-            Assert.False(s.Form.btnQuit.Visible)
+            For Each resumed In {True, False}
+                s.Messages.Clear()
+                Assert.True(s.Go())
+                Dim search = s.Search()
+                s.Click(s.Form.btnPause)
+                s.Click(s.Form.btnGo)
+                Assert.True(s.WaitFor(Function() s.Messages.Contains("Please Quit the current search before starting a new one.")))
+                Assert.Same(search, s.Search())
+                If resumed Then s.Click(s.Form.btnPause)
+                s.Click(s.Form.btnQuit)
+                Assert.True(s.WaitFor(Function() Not search.IsAlive))
+                ' Read on the window's thread, after any update that the search left waiting there.
+                Assert.Equal("", s.Ui(Function() s.Form.StatusBar1.Text))
+                Assert.False(s.Form.btnQuit.Visible)
+            Next
             Assert.False(File.Exists("out.txt"))
             s.Fill(s.Write("short.log", "an error"), "error", "out.txt")
             Assert.True(s.Go())
@@ -109,17 +125,19 @@ Public Class JobTests
     End Sub
 
     <Fact>
-    Sub ExitEndsAPausedSearchAndClosesTheWindow()
-        Using s As New Session()
-            s.Fill(s.LongLog(), "error", "out.txt")
-            Assert.True(s.Go())
-            Dim search = s.Search()
-            s.Click(s.Form.btnPause)
-            s.Click(s.Form.btnExit)
-            Assert.True(s.WaitFor(Function() Not search.IsAlive))
-            Assert.True(s.Form.IsDisposed)
-            Assert.False(File.Exists("out.txt"))
-        End Using
+    Sub ExitOrTheCloseButtonEndsAPausedSearchAndClosesTheWindow()
+        For Each exitButton In {True, False}
+            Using s As New Session()
+                s.Fill(s.LongLog(), "error", "out.txt")
+                Assert.True(s.Go())
+                Dim search = s.Search()
+                s.Click(s.Form.btnPause)
+                If exitButton Then s.Click(s.Form.btnExit) Else s.Ui(Sub() s.Form.Close())
+                Assert.True(s.WaitFor(Function() Not search.IsAlive))
+                Assert.True(s.Form.IsDisposed)
+                Assert.False(File.Exists("out.txt"))
+            End Using
+        Next
     End Sub
 
     <Fact>

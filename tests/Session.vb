@@ -17,6 +17,7 @@ Friend Class Session
     Private ReadOnly window As Thread
 
     Sub New()
+        Control.CheckForIllegalCrossThreadCalls = False
         Directory.CreateDirectory(Folder)
         Directory.SetCurrentDirectory(Folder)
         Dim shown As New ManualResetEvent(False)
