@@ -47,7 +47,7 @@ Public Class Form1
 
         ' The thread is created before validation. If a check fails it is never started, so
         ' IsAlive stays False and the next click replaces it.
-        t = New Thread(New ThreadStart(AddressOf DoStuff))
+        t = New Thread(New ThreadStart(AddressOf Search))
 
         ' set the isDir checkbox if the input file string ends in a "\"
         If txtInputFile.Text.EndsWith("\") Then
@@ -131,7 +131,7 @@ Public Class Form1
 
     End Sub
 
-    <System.Diagnostics.DebuggerStepThrough()> Private Sub DoStuff()
+    <System.Diagnostics.DebuggerStepThrough()> Private Sub Search()
 
         Dim i As Integer
         Dim increm As Double
@@ -308,7 +308,7 @@ Public Class Form1
         txtSearchText.Text = CStr(reg.GetValue("SearchString"))
         txtOutputFile.Text = CStr(reg.GetValue("Output"))
 
-        ' DoStuff stores IsDir as 0 or 1. A missing value leaves the box unchecked.
+        ' Search stores IsDir as 0 or 1. A missing value leaves the box unchecked.
         If reg.GetValue("IsDir") = 1 Then chkIsDir.Checked = True
         reg.Close()
 
