@@ -137,7 +137,7 @@ Public Class Form1
         Dim increm As Double
         Dim aprog As Double
         Dim Readstr As String
-        Dim strn As Object
+        Dim FilePath As Object
 
 #Region "Registry Stuff"
         Dim reg As RegistryKey
@@ -154,7 +154,7 @@ Public Class Form1
         Dim SinglLine As String = Nothing
         Dim OutStr As String = Nothing
         Dim inpPerc As Double = 0
-        Dim Input As Object
+        Dim InputCount As Object
         ' Toggle between file and dir
         If chkIsDir.Checked <> True Then ' File
 
@@ -170,23 +170,23 @@ Public Class Form1
             sI.Close()
 
             ' split into seperate lines
-            Dim SinglFile As String() = Readstr.Split(New String() {vbCrLf, vbCr, vbLf}, StringSplitOptions.None)
+            Dim FileLines As String() = Readstr.Split(New String() {vbCrLf, vbCr, vbLf}, StringSplitOptions.None)
 
             ' search each line for search string
             ' If exists copy to new  variable
-            Input = SinglFile.Length
+            InputCount = FileLines.Length
             ' Each line adds an equal share of 100 percent. For example, 400 lines add 0.25 each.
-            inpPerc = 100 / Input
-            For i = 0 To Input - 1
+            inpPerc = 100 / InputCount
+            For i = 0 To InputCount - 1
 
                 ' The percentage shown is the total before this line's share is added.
-                Me.Invoke(New MethodInvoker(Sub() StatusBar1.Text = "Reading Line " & i + 1 & " of " & Input & vbTab & CInt(aprog) & " % complete"))
+                Me.Invoke(New MethodInvoker(Sub() StatusBar1.Text = "Reading Line " & i + 1 & " of " & InputCount & vbTab & CInt(aprog) & " % complete"))
                 aprog = aprog + inpPerc
                 Me.Invoke(New MethodInvoker(Sub() ProgressBar1.Value = CInt(aprog)))
                 ' The 7 ms pause applies to every line, so 1000 lines add about 7 seconds.
                 Thread.Sleep(7)
 
-                SinglLine = SinglFile(i).ToLower
+                SinglLine = FileLines(i).ToLower
                 ' Both sides are lower-cased, so matching ignores case, and the matched line is
                 ' written out lower-cased.
                 If SinglLine.IndexOf(txtSearchText.Text.ToLower) >= 0 Then
@@ -220,17 +220,17 @@ Public Class Form1
             ' Get the files located in the users directory in to a string array
             Dim strfiles As String() = Directory.GetFiles(txtInputFile.Text)
             ' GetFiles lists only the folder's own files, not those in subfolders.
-            Input = strfiles.Length
+            InputCount = strfiles.Length
             ' An empty folder makes this Infinity, but the loop below then never runs, so the
             ' output file is not written.
-            inpPerc = 100 / Input
-            For Each strn In strfiles
+            inpPerc = 100 / InputCount
+            For Each FilePath In strfiles
                 i = i + 1
-                Me.Invoke(New MethodInvoker(Sub() StatusBar1.Text = "Reading File " & CStr(i) & " of " & Input & vbTab & CInt(aprog) & " % complete"))
+                Me.Invoke(New MethodInvoker(Sub() StatusBar1.Text = "Reading File " & CStr(i) & " of " & InputCount & vbTab & CInt(aprog) & " % complete"))
                 aprog = aprog + inpPerc
                 Me.Invoke(New MethodInvoker(Sub() ProgressBar1.Value = CInt(aprog)))
 
-                Dim fs1 As New FileStream(strn, FileMode.Open, FileAccess.Read)
+                Dim fs1 As New FileStream(FilePath, FileMode.Open, FileAccess.Read)
                 Dim tr1 As New StreamReader(fs1)
                 tr1.BaseStream.Seek(0, SeekOrigin.Begin)
                 Thread.Sleep(7)
@@ -238,17 +238,17 @@ Public Class Form1
                 strInputStr = Readstr.ToLower
                 If strInputStr.IndexOf(txtSearchText.Text.ToLower) >= 0 Then
                     ' search for string in currently open file
-                    OutStr &= strn & vbCrLf
+                    OutStr &= FilePath & vbCrLf
                     ' The copy keeps only the file name, the text after the last backslash.
-                    Dim SingLine As String() = strn.split("\")
-                    Dim FoundFile As String = SingLine(SingLine.Length - 1)
+                    Dim PathParts As String() = FilePath.split("\")
+                    Dim FoundFile As String = PathParts(PathParts.Length - 1)
                     ' PML_Found_Files is relative to the working directory. A copy with the same
                     ' name overwrites an earlier one.
                     If Directory.Exists("PML_Found_Files") Then
-                        File.Copy(strn, "PML_Found_Files\" & FoundFile, True)
+                        File.Copy(FilePath, "PML_Found_Files\" & FoundFile, True)
                     Else
                         Directory.CreateDirectory("PML_Found_Files")
-                        File.Copy(strn, "PML_Found_Files\" & FoundFile, True)
+                        File.Copy(FilePath, "PML_Found_Files\" & FoundFile, True)
                     End If
 
                 End If
