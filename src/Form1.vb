@@ -134,7 +134,6 @@ Public Class Form1
     <System.Diagnostics.DebuggerStepThrough()> Private Sub Search()
 
         Dim i As Integer
-        Dim increm As Double
         Dim aprog As Double
         Dim Readstr As String
         Dim FilePath As Object
@@ -150,7 +149,6 @@ Public Class Form1
 
         Me.Invoke(New MethodInvoker(Sub() ProgressBar1.Visible = True))
         Me.Invoke(New MethodInvoker(Sub() ProgressBar1.Value = 0))
-        Dim strInputStr As String = Nothing
         Dim SinglLine As String = Nothing
         Dim OutStr As String = Nothing
         Dim inpPerc As Double = 0
@@ -226,7 +224,7 @@ Public Class Form1
             inpPerc = 100 / InputCount
             For Each FilePath In strfiles
                 i = i + 1
-                Me.Invoke(New MethodInvoker(Sub() StatusBar1.Text = "Reading File " & CStr(i) & " of " & InputCount & vbTab & CInt(aprog) & " % complete"))
+                Me.Invoke(New MethodInvoker(Sub() StatusBar1.Text = "Reading File " & i & " of " & InputCount & vbTab & CInt(aprog) & " % complete"))
                 aprog = aprog + inpPerc
                 Me.Invoke(New MethodInvoker(Sub() ProgressBar1.Value = CInt(aprog)))
 
@@ -235,8 +233,7 @@ Public Class Form1
                 tr1.BaseStream.Seek(0, SeekOrigin.Begin)
                 Thread.Sleep(7)
                 Readstr = tr1.ReadToEnd() ' output the data 
-                strInputStr = Readstr.ToLower
-                If strInputStr.IndexOf(txtSearchText.Text.ToLower) >= 0 Then
+                If Readstr.ToLower.IndexOf(txtSearchText.Text.ToLower) >= 0 Then
                     ' search for string in currently open file
                     OutStr &= FilePath & vbCrLf
                     ' The copy keeps only the file name, the text after the last backslash.
